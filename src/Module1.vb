@@ -21,7 +21,7 @@ Module Module1
     End Function
 
     Public Function chgTime(ByVal t As DateTime) As String
-        Return t.ToString("yyyy-MM-ddTHH:mm:ssZ")
+        Return t.ToString("yyyy-MM-ddTHH\:mm\:ssZ")
     End Function
 
     Public Function strToTime(ByVal xmlTime As String) As DateTime

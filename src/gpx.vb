@@ -54,13 +54,13 @@ Public Class gpx
 
 
     ''' <summary>
-    ''' The setter takes semicircles and stores degrees, which the getter returns: 1073741824
-    ''' becomes 90.
+    ''' The setter takes semicircles and stores degrees, which the getter returns with a decimal
+    ''' point in any culture: 1073741824 becomes 90.
     ''' </summary>
     <XmlAttribute("lat")>
     Public Property lat() As String
         Get
-            Return _lat
+            Return _lat.ToString(Globalization.CultureInfo.InvariantCulture)
         End Get
         Set(ByVal sv As String)
             _lat = getSemicirclesToDegree(sv).ToString
@@ -70,7 +70,7 @@ Public Class gpx
     <XmlAttribute("lon")>
     Public Property lon() As String
         Get
-            Return _lon
+            Return _lon.ToString(Globalization.CultureInfo.InvariantCulture)
         End Get
         Set(ByVal sv As String)
             _lon = getSemicirclesToDegree(sv).ToString
@@ -79,7 +79,7 @@ Public Class gpx
 
     ''' <summary>
     ''' This setter and the ones below also copy their converted value into extensions, which is the
-    ''' copy written to XML.
+    ''' copy written to XML, decimals with a point in any culture.
     ''' </summary>
     <XmlIgnore()>
     Public Property distance() As String
@@ -88,7 +88,7 @@ Public Class gpx
         End Get
         Set(ByVal sv As String)
             _distance = sv
-            extensions.distance = _distance
+            extensions.distance = _distance.ToString(Globalization.CultureInfo.InvariantCulture)
         End Set
     End Property
 
@@ -99,7 +99,7 @@ Public Class gpx
         End Get
         Set(ByVal sv As String)
             _speed = sv
-            extensions.speed = _speed
+            extensions.speed = _speed.ToString(Globalization.CultureInfo.InvariantCulture)
         End Set
     End Property
 
@@ -132,7 +132,7 @@ Public Class gpx
         End Get
         Set(ByVal sv As String)
             _enhAlt = sv
-            extensions.enhancedAltitude = _enhAlt
+            extensions.enhancedAltitude = _enhAlt.ToString(Globalization.CultureInfo.InvariantCulture)
         End Set
     End Property
 
@@ -143,7 +143,7 @@ Public Class gpx
         End Get
         Set(ByVal sv As String)
             _enhSpeed = sv
-            extensions.enhancedSpeed = _enhSpeed
+            extensions.enhancedSpeed = _enhSpeed.ToString(Globalization.CultureInfo.InvariantCulture)
         End Set
     End Property
 
@@ -256,10 +256,10 @@ Public Class gpx
         Dim dy, dx As Double
         Const ke As Double = 6370
 
-        dy = ToRadian(Math.Abs(_lat - g.lat))
-        dx = ToRadian(Math.Abs(_lon - g.lon))
+        dy = ToRadian(Math.Abs(_lat - g._lat))
+        dx = ToRadian(Math.Abs(_lon - g._lon))
 
-        a = Math.Sin(dy / 2) * Math.Sin(dy / 2) + Math.Cos(ToRadian(_lat)) * Math.Cos(ToRadian(g.lat)) * Math.Sin(dx / 2) * Math.Sin(dx / 2)
+        a = Math.Sin(dy / 2) * Math.Sin(dy / 2) + Math.Cos(ToRadian(_lat)) * Math.Cos(ToRadian(g._lat)) * Math.Sin(dx / 2) * Math.Sin(dx / 2)
         c = Math.Asin(Math.Sqrt(a)) * 2 * ke
         ' Heights are in metres, so they are divided by 1000 to match c in kilometres.
         d = Math.Sqrt(c * c + (Math.Abs(_ele - g.ele) / 1000) * (Math.Abs(_ele - g.ele) / 1000))

@@ -60,11 +60,18 @@ Public Class Form1Tests
     <Fact>
     Public Sub SaveWritesTheTrackAsGpx()
         Dim path As String = IO.Path.GetTempFileName()
-        Using form As New Form1
-            form.Show()
-            form.OpenFit(WriteTrack(2))
-            form.SaveGpx(path)
-        End Using
+        ' Finnish writes decimals with a comma and times with dots; the GPX keeps points and colons.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fi-FI")
+        Try
+            Using form As New Form1
+                form.Show()
+                form.OpenFit(WriteTrack(2))
+                form.SaveGpx(path)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
 
         Assert.StartsWith("<?xml version=""1.0"" encoding=""utf-8""?>", IO.File.ReadAllText(path))
         Dim doc As New Xml.XmlDocument
@@ -74,6 +81,7 @@ Public Class Form1Tests
         Dim first As Xml.XmlNode = points(0)
         Assert.Equal("45", first.Attributes("lat").Value)
         Assert.Equal("-90", first.Attributes("lon").Value)
+        Assert.Equal("45.0000999961048", points(1).Attributes("lat").Value)
         Assert.Equal("2021-09-08T01:46:40Z", first("time").InnerText)
         Assert.Equal("101", first("ele").InnerText)
         Assert.Equal("150", first("extensions")("hr").InnerText)
