@@ -7,9 +7,8 @@ Module FitHeaderRead
 
         Dim firstbyteArray As Byte()
         ReDim firstbyteArray(0)
-        Dim bytesRead As Integer
 
-        bytesRead = bytestream.Read(firstbyteArray, 0, 1)
+        bytestream.Read(firstbyteArray, 0, 1)
 
         ' An empty file leaves 0 here and is rejected.
         If firstbyteArray(0) <> 14 And firstbyteArray(0) <> 12 Then
@@ -22,7 +21,7 @@ Module FitHeaderRead
         ' a 14-byte header that is indexes 0 to 12. A short file leaves zeros, which fail the
         ' signature check.
         ReDim restOfbyteArray(firstbyteArray(0) - 2)
-        bytesRead = bytestream.Read(restOfbyteArray, 0, restOfbyteArray.Length)
+        bytestream.Read(restOfbyteArray, 0, restOfbyteArray.Length)
 
         bytestream.Close()
 
@@ -48,16 +47,14 @@ Module FitHeaderRead
             Dim fitFile As Byte()
             ReDim fitFile(fitStream.Length - 1)
 
-            Dim bytesRead As Integer
-
-            bytesRead = fitStream.Read(fitFile, 0, fitStream.Length)
+            fitStream.Read(fitFile, 0, fitStream.Length)
             fitStream.Close()
 
             Dim byteOffset As UInt32
 
             byteOffset = headeroffset
 
-            Dim currentRecordType As Boolean
+            Dim littleEndian As Boolean
 
             ' Header bytes 4 to 7 hold the size of the records, which the file's CRC follows.
             Dim dataEnd As Long = headeroffset + readFitValue(fitFile, 4, 4, True)
@@ -94,13 +91,13 @@ Module FitHeaderRead
                     ' byte.
                     byteOffset += 2
                     If fitFile(byteOffset) = 0 Then
-                        currentRecordType = &H1 'Little Endian format
+                        littleEndian = True 'Little Endian format
                     Else
-                        currentRecordType = &H0 'Big Endian format
+                        littleEndian = False 'Big Endian format
                     End If
                     byteOffset += 1
-                    defLittleEndian(localType) = currentRecordType
-                    defGlobal(localType) = readFitValue(fitFile, byteOffset, 2, currentRecordType)
+                    defLittleEndian(localType) = littleEndian
+                    defGlobal(localType) = readFitValue(fitFile, byteOffset, 2, littleEndian)
                     ReDim defFields(localType)(3 * fitFile(byteOffset + 2) - 1)
                     Array.Copy(fitFile, byteOffset + 3, defFields(localType), 0, defFields(localType).Length)
                     byteOffset += 3 + defFields(localType).Length
