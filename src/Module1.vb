@@ -7,12 +7,11 @@ Module Module1
     ''' </summary>
     Public Function getTimestamp(ByVal timeStamp As UInteger) As DateTime
         Const strTimestamp As String = "1989/12/31 0:0:0"
-        Return DateTime.Parse(strTimestamp).AddSeconds(CDbl(timeStamp))
+        Return DateTime.Parse(strTimestamp).AddSeconds(timeStamp)
     End Function
 
     Public Function getTimeSpan(ByVal timeSecond As Single) As TimeSpan
-        Dim t As TimeSpan = New TimeSpan(0, 0, CInt(timeSecond))
-        Return t
+        Return New TimeSpan(0, 0, CInt(timeSecond))
     End Function
 
     Public Function getSemicirclesToDegree(ByVal semicircles As Integer) As Double
@@ -27,10 +26,8 @@ Module Module1
     Public Function strToTime(ByVal xmlTime As String) As DateTime
         Dim indexT As Integer = xmlTime.IndexOf("T")
         Dim indexZ As Integer
-        Dim answer As DateTime
         indexZ = xmlTime.IndexOf("Z")
         ' Input lacking T or Z makes Substring throw.
-        answer = CDate(xmlTime.Substring(0, indexT) & " " & (xmlTime.Substring(indexT + 1, indexZ - indexT - 1)))
-        Return answer
+        Return CDate(xmlTime.Substring(0, indexT) & " " & xmlTime.Substring(indexT + 1, indexZ - indexT - 1))
     End Function
 End Module
