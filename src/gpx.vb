@@ -254,13 +254,13 @@ Public Class gpx
     Public Function diffDistance(ByVal g As gpx) As Integer
         Dim a, c, d As Double
         Dim dy, dx As Double
-        Const ke As Double = 6370
+        Const earthRadius As Double = 6370
 
         dy = ToRadian(Math.Abs(_lat - g._lat))
         dx = ToRadian(Math.Abs(_lon - g._lon))
 
         a = Math.Sin(dy / 2) * Math.Sin(dy / 2) + Math.Cos(ToRadian(_lat)) * Math.Cos(ToRadian(g._lat)) * Math.Sin(dx / 2) * Math.Sin(dx / 2)
-        c = Math.Asin(Math.Sqrt(a)) * 2 * ke
+        c = Math.Asin(Math.Sqrt(a)) * 2 * earthRadius
         ' Heights are in metres, so they are divided by 1000 to match c in kilometres.
         d = Math.Sqrt(c * c + (Math.Abs(_ele - g.ele) / 1000) * (Math.Abs(_ele - g.ele) / 1000))
         Return d * 1000
